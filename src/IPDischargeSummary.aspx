@@ -40,6 +40,10 @@
                 window.open(RequestUrl, '_self');
             }
 
+            function AddSelectClass() {
+                $('#DivDischarge,#DivApproved').css({ '-webkit-user-select': 'text', '-moz-user-select': 'text', '-ms-user-select': 'text', 'user-select': 'text' });
+            }
+
             $(document).on('click', '#imgbtnclose', function () {
                 RequestUrl = "EMRPatientRecord.aspx?Pt_No=" + '<%=HttpUtility.JavaScriptStringEncode(Request("Pt_No"))%>' + "&ViewType=" + '<%=HttpUtility.JavaScriptStringEncode(Request("ViewType"))%>';
                 window.open(RequestUrl, '_self');
@@ -71,6 +75,7 @@
 <body>
     <form id="frmDisSummary" runat="server" style="padding-top: 40px;">
     <input type="hidden" runat="server" id="hdnDsslno" />
+    <div id="DivPageToolBar" style="display: none;">
     <div id="IPDateSelDiv" runat="server">
         </div>
     </div>

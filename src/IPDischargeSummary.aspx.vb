@@ -977,7 +977,7 @@ Partial Class EMR_IPDischargeSummary
                 sHtml.AppendLine("<table class='TableData FS11 TableDataHover' style='width:100%;'>")
                 sHtml.AppendLine("<tr>")
                 sHtml.AppendLine("<td>")
-                If dtDiagnosis.Rows.Count > 0 Then
+                If CopiedtDiagnosis.Rows.Count = 0 Then
                     For Each row As DataRow In dtDiagnosis.Rows
                         sHtml.AppendLine("<article>")
                         If row("ICD_TYPE") = 1 Then
@@ -1113,6 +1113,7 @@ Partial Class EMR_IPDischargeSummary
             End If
 
             'ALLERGIES
+            PageIndex = 0
             If Request("pt_no") <> "" Then
                 dtAllegies = IpNoBLL.LoadDischargeAllergies(Request("pt_no"))
             End If
@@ -1396,7 +1397,7 @@ Partial Class EMR_IPDischargeSummary
         If addScriptTag Then
             Script = "$(document).ready(function() {   " & Script & "});"
         End If
-        ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") & Rnd(1500), Script, True)
+        ClientScript.RegisterClientScriptBlock(Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") & Rnd(1500), Script, True)
     End Sub
     Private Sub LoadDisachargedate()
         Dim DataDac As New DischargeSummaryBLL

@@ -5,10 +5,9 @@ Imports System.Web.UI.HtmlControls
 Namespace ASP
     Public Class emr_ipdischargesummary_aspx
         Inherits Global.EMR_IPDischargeSummary
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
-
-        Private Shared __stringResource As Object
 
         Private Shared __fileDependencies As Object
 
@@ -17,7 +16,6 @@ Namespace ASP
             MyBase.New()
             Me.AppRelativeVirtualPath = "~/EMR/IPDischargeSummary.aspx"
             If Not __initialized Then
-                __stringResource = Me.ReadStringResource()
                 Dim dependencies(1) As String
                 dependencies(0) = "~/EMR/IPDischargeSummary.aspx"
                 dependencies(1) = "~/EMR/IPDischargeSummary.aspx.vb"
@@ -88,7 +86,7 @@ Namespace ASP
             parameterContainer.Controls(2).RenderControl(__w)
             __w.Write(vbCrLf & "    <script type=""text/javascript"" src=""../jqueryui/js/jquery-1.9.0.js""></script>" & vbCrLf & "    ")
             parameterContainer.Controls(3).RenderControl(__w)
-            Me.WriteUTF8ResourceString(__w, 0, 4955, True)
+            __w.Write(vbCrLf & "   " & vbCrLf & "    <script type=""text/javascript"">" & vbCrLf & "    $(document).ready(function () {" & vbCrLf & "            if ('")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("Disdate")))
             __w.Write("' != """") {" & vbCrLf & "                $('#IPDateSelDiv ul li').removeClass('MenuActive');" & vbCrLf & "                $('#IPDateSelDiv ul li').each(function () {" & vbCrLf & "                    if ($(this).attr('data-disdate') == '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("Disdate")))
@@ -106,7 +104,7 @@ Namespace ASP
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("AdmitDate")))
             __w.Write("' + ""&Tdate="" + '")
             __w.Write(DateTime.Today.ToString("dd/MM/yyyy"))
-            Me.WriteUTF8ResourceString(__w, 4955, 472, True)
+            __w.Write("';" & vbCrLf & "            ////                window.open(RequestUrl, '_self');" & vbCrLf & "            ////            }" & vbCrLf & "            ////            else {" & vbCrLf & vbCrLf & "            ////                RequestUrl = ""LabResults.aspx?Pt_No="" + '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("pt_no")))
             __w.Write("' + ""&IpNo="" + '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("IpNo")))
@@ -118,7 +116,7 @@ Namespace ASP
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("AdmitDate")))
             __w.Write("' + ""&Tdate="" + '")
             __w.Write(DateTime.Today.ToString("dd/MM/yyyy"))
-            Me.WriteUTF8ResourceString(__w, 5427, 596, True)
+            __w.Write("';" & vbCrLf & "            ////                window.open(RequestUrl, '_self');" & vbCrLf & vbCrLf & "            ////            }" & vbCrLf & "            RequestUrl = ""LabResults.aspx?Pt_No="" + '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("pt_no")))
             __w.Write("' + ""&IpNo="" + '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("IpNo")))
@@ -130,7 +128,7 @@ Namespace ASP
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("AdmitDate")))
             __w.Write("' + ""&Tdate="" + '")
             __w.Write(DateTime.Today.ToString("dd/MM/yyyy"))
-            Me.WriteUTF8ResourceString(__w, 6023, 476, True)
+            __w.Write("';" & vbCrLf & "            window.open(RequestUrl, '_self');" & vbCrLf & "            " & vbCrLf & "            });" & vbCrLf & vbCrLf & "            function ShowLabResults() {" & vbCrLf & "                RequestUrl = ""LabResults.aspx?Pt_No="" + '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("pt_no")))
             __w.Write("' + ""&IpNo="" + '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("IpNo")))
@@ -142,13 +140,13 @@ Namespace ASP
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("AdmitDate")))
             __w.Write("' + ""&Tdate="" + '")
             __w.Write(DateTime.Today.ToString("dd/MM/yyyy"))
-            Me.WriteUTF8ResourceString(__w, 6499, 1531, True)
+            __w.Write("';" & vbCrLf & "                window.open(RequestUrl, '_self');" & vbCrLf & "            }" & vbCrLf & vbCrLf & "            function AddSelectClass() {" & vbCrLf & "                $('#DivDischarge,#DivApproved').css({ '-webkit-user-select': 'text', '-moz-user-select': 'text', '-ms-user-select': 'text', 'user-select': 'text' });" & vbCrLf & "            }" & vbCrLf & vbCrLf & "            $(document).on('click', '#imgbtnclose', function () {" & vbCrLf & "                RequestUrl = ""EMRPatientRecord.aspx?Pt_No="" + '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("Pt_No")))
-            Me.WriteUTF8ResourceString(__w, 8030, 341, True)
+            __w.Write("' + ""&ViewType="" + '")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("ViewType")))
             __w.Write("';" & vbCrLf & "                window.open(RequestUrl, '_self');" & vbCrLf & vbCrLf & "            });" & vbCrLf & vbCrLf & "            if ('")
             __w.Write(HttpUtility.JavaScriptStringEncode(Request("Popup")))
-            Me.WriteUTF8ResourceString(__w, 8371, 326, True)
+            __w.Write("' == ""1"") {" & vbCrLf & "                $('.inPat .allPat').removeClass('allPat').addClass('DivPat');" & vbCrLf & "                $('.allFoot .DivCon').removeClass('DivCon').addClass('DivFoot');" & vbCrLf & "                " & vbCrLf & "                $('.inPat .DivPat').each(function (i, o) {" & vbCrLf & "                    if ((i + 1) % 2 == 0) {" & vbCrLf & "                        $(this).css({ 'background-color': 'WhiteSmoke' });" & vbCrLf & "                    }" & vbCrLf & "                });" & vbCrLf & "                $('.allFoot .DivFoot').each(function (i, o) {" & vbCrLf & "                    if ((i + 1) % 2 == 0) {" & vbCrLf & "                        $(this).css({ 'background-color': 'WhiteSmoke' });" & vbCrLf & "                    }" & vbCrLf & "                });" & vbCrLf & "                function DC() {" & vbCrLf & "                    $('.inPat').append($('.divLable2').width());" & vbCrLf & "                    $('.allFoot').append($('.divLable2').width());" & vbCrLf & "                }" & vbCrLf & "            }" & vbCrLf & "       " & vbCrLf & "    </script>" & vbCrLf)
         End Sub
 
         <DebuggerNonUserCode()>
@@ -258,7 +256,7 @@ Namespace ASP
             __parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    "))
             __ctrl1 = Me.__BuildControlhdnDsslno()
             __parser.AddParsedSubObject(__ctrl1)
-            __parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(8697, 810, True))
+            __parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    <div id=""DivPageToolBar"" style=""display: none;"">" & vbCrLf & "    "))
             __ctrl2 = Me.__BuildControlIPDateSelDiv()
             __parser.AddParsedSubObject(__ctrl2)
             __parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    </div>" & vbCrLf & "    "))
@@ -295,7 +293,6 @@ Namespace ASP
         <DebuggerNonUserCode()>
         Protected Overrides Sub FrameworkInitialize()
             MyBase.FrameworkInitialize()
-            Me.SetStringResourcePointer(__stringResource, 0)
             Me.__BuildControlTree(Me)
             Me.AddWrappedFileDependencies(__fileDependencies)
             Me.Request.ValidateInput()
