@@ -10,5 +10,7 @@ Public Class PreviousSummaryTests
         AssertContainsAll(strChosen, "Course of the first admission", "Riverside Clinic</th>", "DEPARTMENT OF ORTHOPAEDIC SURGERY AND TRAUMATOLOGY",
             "if ($(this).attr('data-disdate') == '10/03/2025')")
         Assert.DoesNotContain("Course of the second admission", strChosen)
+        Dim strNoHospital As String = GetPage(SummaryUrl & "CallFrom=PrvDisSumD&Pt_No=P906&IpNo=IP906C&DsSlno=9063&Disdate=05/01/2024")
+        AssertContainsAll(strNoHospital, "Course of the admission without a hospital code", "City General Hospital</th>", "DEPARTMENT OF CARDIOLOGY")
     End Sub
 End Class

@@ -59,6 +59,7 @@ INSERT INTO inpatient VALUES
     ('IP905', 'P905', '2019-06-01 08:00', '2019-06-05 08:00', 'W1-03'),
     ('IP906A', 'P906', '2025-03-01 08:00', '2025-03-10 08:00', 'W3-01'),
     ('IP906B', 'P906', '2026-10-01 08:00', '2026-10-05 08:00', 'W3-02'),
+    ('IP906C', 'P906', '2024-01-01 08:00', '2024-01-05 08:00', 'W3-03'),
     ('IP907', 'P907', '2026-08-01 08:00', '2026-08-02 08:00', 'W1-04'),
     ('IP910', 'P910', '2026-12-01 09:00', NULL, 'W4-01'),
     ('IP911', 'P911', '2026-12-01 09:00', NULL, 'W4-02');
@@ -100,11 +101,12 @@ INSERT INTO discharge_medicine (ds_slno, itemcode, brand_name, dsc_medicine, mul
 INSERT INTO discharge_medicine_dose (ds_slno, itemcode, itemmultifreq, itemmultiperiod, itemmultiperioddays, itemmultidose) VALUES
     (9004, 'M3', 'Morning', 'for ', '30 days', 1), (9004, 'M3', 'Night', 'for ', '30 days', 0);
 
--- An admission before the access-from date; a patient with two discharges; a summary whose doctor is missing.
+-- An admission before the access-from date; a patient with three discharges, the oldest without a hospital code; a summary whose doctor is missing.
 INSERT INTO discharge_summary (ds_slno, pt_no, ip_no, do_code, dsc_mhcode, dsc_course) VALUES
     (9005, 'P905', 'IP905', 'D91', 'H91', 'Course of the old admission'),
     (9061, 'P906', 'IP906A', 'D92', 'H92', 'Course of the first admission'),
     (9062, 'P906', 'IP906B', 'D91', 'H91', 'Course of the second admission'),
+    (9063, 'P906', 'IP906C', 'D91', NULL, 'Course of the admission without a hospital code'),
     (9007, 'P907', 'IP907', 'D99', 'H91', 'Course without a doctor');
 
 -- Pre-discharge: P910's consultations with D91; P911's newest has neither diagnosis nor medicines.
