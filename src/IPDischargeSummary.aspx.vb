@@ -319,8 +319,10 @@ Partial Class EMR_IPDischargeSummary
 
                         sHtml.AppendLine("</table>")
                     End If
+                    sHtml.AppendLine("</td></tr>")
+                Else
+                    sHtml.AppendLine("<table border='0' id='TblData'  width='100%' cellpadding='2' cellspacing='5'>")
                 End If
-                sHtml.AppendLine("</td></tr>")
 
                 If Not IsDBNull(dtDisSummary.Rows(0)("dsc_diagnosis")) Then
                     sHtml.AppendLine("<tr style='height:30px'>")
@@ -660,7 +662,7 @@ Partial Class EMR_IPDischargeSummary
                         End If
 
                         sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("DSN_DAYS")), "", row("DSN_DAYS")) & "</td>")
-                        sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("Remarks")), "", row("Remarks")) & "</td>")
+                        sHtml.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(row("Remarks")), "", row("Remarks")).ToString()) & "</td>")
                         sHtml.AppendLine("</tr>")
                         IsAllergy = True
                     Next
@@ -681,8 +683,8 @@ Partial Class EMR_IPDischargeSummary
                         PageIndex += 1
                         sHtml.AppendLine("<tr>")
                         sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
-                        sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("OTHER_MED")), "", row("OTHER_MED")) & "</td>")
-                        sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("OTHER_REM")), "", row("OTHER_REM")) & "</td>")
+                        sHtml.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(row("OTHER_MED")), "", row("OTHER_MED")).ToString()) & "</td>")
+                        sHtml.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(row("OTHER_REM")), "", row("OTHER_REM")).ToString()) & "</td>")
                         sHtml.AppendLine("</tr>")
                     Next
                     sHtml.AppendLine("</Table>")
@@ -747,8 +749,8 @@ Partial Class EMR_IPDischargeSummary
                 ElseIf Countno = 2 Then
                     strDiet += "CRF Diet,"
                 End If
-                If Not IsDBNull(dtDisSummary.Rows(0)("DSN_K")) AndAlso dtDisSummary.Rows(0)("DSN_K").ToString() <> 0 Then
-                    strDiet += dtDisSummary.Rows(0)("DSN_K").ToString() + "(C) Calories,"
+                If Not IsDBNull(dtDisSummary.Rows(0)("DSN_cals")) AndAlso dtDisSummary.Rows(0)("DSN_cals").ToString() <> 0 Then
+                    strDiet += dtDisSummary.Rows(0)("DSN_cals").ToString() + "(C) Calories,"
                 End If
                 If Not IsDBNull(dtDisSummary.Rows(0)("DSN_PROTIEN")) AndAlso dtDisSummary.Rows(0)("DSN_PROTIEN").ToString() <> 0 Then
                     strDiet += dtDisSummary.Rows(0)("DSN_PROTIEN").ToString() + " Protein,"
@@ -756,8 +758,8 @@ Partial Class EMR_IPDischargeSummary
                 If Not IsDBNull(dtDisSummary.Rows(0)("DSN_SALT")) AndAlso dtDisSummary.Rows(0)("DSN_SALT").ToString() <> 0 Then
                     strDiet += dtDisSummary.Rows(0)("DSN_SALT").ToString() + "(gms) Salt,"
                 End If
-                If Not IsDBNull(dtDisSummary.Rows(0)("DSN_cals")) AndAlso dtDisSummary.Rows(0)("DSN_cals").ToString() <> 0 Then
-                    strDiet += dtDisSummary.Rows(0)("DSN_cals").ToString() + "(meqv) Potassium,"
+                If Not IsDBNull(dtDisSummary.Rows(0)("DSN_K")) AndAlso dtDisSummary.Rows(0)("DSN_K").ToString() <> 0 Then
+                    strDiet += dtDisSummary.Rows(0)("DSN_K").ToString() + "(meqv) Potassium,"
                 End If
                 If Not IsDBNull(dtDisSummary.Rows(0)("DSN_fluids")) AndAlso dtDisSummary.Rows(0)("DSN_fluids").ToString() <> 0 Then
                     strDiet += dtDisSummary.Rows(0)("DSN_fluids").ToString() + "(Ltrs) Fluids"
@@ -1173,7 +1175,7 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.AppendLine("<td class='TableData'>" + StrConv(row("MedicineName"), VbStrConv.ProperCase) + " (" + StrConv(row("GenericName"), VbStrConv.ProperCase) + ")</td>")
                     sHtml.AppendLine("<td class='TableData'> " & IIf(IsDBNull(row("Dosage")), "", row("Dosage")) & "</td>")
                     sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("Total_Qty")), "", row("Total_Qty")) & "</td>")
-                    sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("Remarks")), "", row("Remarks")) & "</td>")
+                    sHtml.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(row("Remarks")), "", row("Remarks")).ToString()) & "</td>")
                     sHtml.AppendLine("</tr>")
                     IsAllergy = True
                 Next
@@ -1280,13 +1282,13 @@ Partial Class EMR_IPDischargeSummary
                 sHtml.Append(" <tr>")
                 sHtml.Append("<td bgcolor='#F5F5F5' class='style1'>Address</td>")
                 If Not IsDBNull(dtPtTableList.Rows(0)("address1")) Then
-                    sHtml.Append(" <td class='PatientDetails'><strong>" & dtPtTableList.Rows(0)("address1") & "</strong></td>")
+                    sHtml.Append(" <td class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(dtPtTableList.Rows(0)("address1").ToString()) & "</strong></td>")
                 Else
                     sHtml.Append(" <td><strong></strong></td>")
                 End If
                 sHtml.Append("<td bgcolor='#F5F5F5'>Admit Date</td>")
                 If Not IsDBNull(dtPtTableList.Rows(0)("AdmitDate")) Then
-                    sHtml.Append("<td class='PatientDetails'><strong>" + objGenFunctions.GetDateString(CDate(dtPtTableList.Rows(0)("AdmitDate")), "dd/MM/yyyy hh:m:ss tt") + "</strong></td>")
+                    sHtml.Append("<td class='PatientDetails'><strong>" + objGenFunctions.GetDateString(CDate(dtPtTableList.Rows(0)("AdmitDate")), "dd/MM/yyyy hh:mm:ss tt") + "</strong></td>")
                 Else
                     sHtml.Append("<td><strong></strong></td>")
                 End If
@@ -1296,9 +1298,9 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.Append("<tr>")
                     sHtml.Append("<td bgcolor='#F5F5F5' class='style1'></td>")
                     If Not IsDBNull(dtPtTableList.Rows(0)("address2")) Then
-                        sHtml.Append("<td class='PatientDetails'><strong>" & dtPtTableList.Rows(0)("address2"))
+                        sHtml.Append("<td class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(dtPtTableList.Rows(0)("address2").ToString()))
                         If Not IsDBNull(dtPtTableList.Rows(0)("address3")) Then
-                            sHtml.Append("," & dtPtTableList.Rows(0)("address3") & "</strong></td>")
+                            sHtml.Append("," & HttpUtility.HtmlEncode(dtPtTableList.Rows(0)("address3").ToString()) & "</strong></td>")
                         Else
                             sHtml.Append("</strong></td>")
                         End If
@@ -1306,7 +1308,7 @@ Partial Class EMR_IPDischargeSummary
                         sHtml.Append("<td><strong></strong></td>")
                     End If
                     sHtml.Append("<td bgcolor='#F5F5F5'>Death Date</td>")
-                    sHtml.Append("<td class='PatientDetails'><strong>" + objGenFunctions.GetDateString(DtathDate, "dd/MM/yyyy hh:m:ss tt") + "</strong></td>")
+                    sHtml.Append("<td class='PatientDetails'><strong>" + objGenFunctions.GetDateString(DtathDate, "dd/MM/yyyy hh:mm:ss tt") + "</strong></td>")
                 End If
                 sHtml.Append("</tr>")
                 sHtml.Append(" <tr>")
@@ -1316,9 +1318,9 @@ Partial Class EMR_IPDischargeSummary
                 sHtml.Append("<td bgcolor='#F5F5F5' class='style1'></td>")
                 If DtathDate = Nothing Then
                     If Not IsDBNull(dtPtTableList.Rows(0)("address2")) Then
-                        sHtml.Append("<td class='PatientDetails'><strong>" & dtPtTableList.Rows(0)("address2"))
+                        sHtml.Append("<td class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(dtPtTableList.Rows(0)("address2").ToString()))
                         If Not IsDBNull(dtPtTableList.Rows(0)("address3")) Then
-                            sHtml.Append("," & dtPtTableList.Rows(0)("address3") & "</strong></td>")
+                            sHtml.Append("," & HttpUtility.HtmlEncode(dtPtTableList.Rows(0)("address3").ToString()) & "</strong></td>")
                         Else
                             sHtml.Append("</strong></td>")
                         End If
@@ -1342,7 +1344,7 @@ Partial Class EMR_IPDischargeSummary
                 sHtml.Append("<td bgcolor='#F5F5F5'>Discharge Date</td>")
 
                 If Not IsDBNull(dtPtTableList.Rows(0)("DischargeDate")) Then
-                    sHtml.Append("<td class='PatientDetails'><strong>" + objGenFunctions.GetDateString(CDate(dtPtTableList.Rows(0)("DischargeDate")), "dd/MM/yyyy hh:m:ss tt") + "</strong></td>")
+                    sHtml.Append("<td class='PatientDetails'><strong>" + objGenFunctions.GetDateString(CDate(dtPtTableList.Rows(0)("DischargeDate")), "dd/MM/yyyy hh:mm:ss tt") + "</strong></td>")
                 Else
                     dtDischargeDate = oIPDischargeBLL.GetDischargeDate(Request("Pt_No").ToString(), Request.QueryString("IpNo").ToString, "", "", "")
                     If Not dtDischargeDate Is Nothing AndAlso Not IsDBNull(dtDischargeDate.Rows(0).Item("disdate")) Then

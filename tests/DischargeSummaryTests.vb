@@ -5,13 +5,13 @@ Public Class DischargeSummaryTests
     Public Sub ShowsEverySectionOfTheSummary()
         AssertContainsAll(GetPage(P901), "City General Hospital", "12 Lake Road, Kochi<br/>Phone : 0484-2555000", ">DISCHARGE SUMMARY</th>",
             "DEPARTMENT OF CARDIOLOGY", "TblDoctor'", "Dr. Anita Rao MD, DM", "Dr. Leela Menon", "TblDoctorRight'", "Dr. Vikram Nair MS Ortho",
-            "Ravi Kumar", "Male/66 Years", "W2-14", "Central", "28/11/2026 11:0:00 AM", "130 / 80 mm Hg", "72.5 Kg",
+            "Ravi Kumar", "Male/66 Years", "W2-14", "Central", "14 &amp; 15 Temple Street", "28/11/2026 11:00:00 AM", "130 / 80 mm Hg", "72.5 Kg",
             "Final Diagnosis", "Old healed tuberculosis", "Cardiology OPD with reports", "Penicillin", "Surgery Details",
             "Chest pain for two hours", "Hypertensive for ten years", "Smoker", "Admitted with anterior wall MI", "Pulse 96, chest clear",
             "Cardiomegaly on chest X-ray", "05/12/2026 10:00:00 AM", "Explained the prognosis", "Surgical Details", "LAD block",
             "Thrombolysed; uneventful stay", "Thrombolysis and antiplatelets", "Stabilised before angiography", "No complications after angiography",
-            "Single vessel disease", "Stable at discharge", "Advice on Discharge", "Ecosprin 75 (Aspirin)", " Once Daily", "After food",
-            "Other Advice on Discharge", "30 minutes a day", "Avoid strenuous work", "For Emergency Contact  : 0484-2555999",
+            "Single vessel disease", "Stable at discharge", "Advice on Discharge", "Ecosprin 75 (Aspirin)", " Once Daily", ">After food &amp; at bedtime<",
+            "Other Advice on Discharge", ">Walking &amp; yoga<", "30 minutes a day", "Avoid strenuous work", "For Emergency Contact  : 0484-2555999",
             "12/12/2026 09:30:00 AM", "Review after 2 Weeks", "Diabetic Diet,5(gms) Salt,", "ECG: ST elevation V1-V4",
             "Prepared By</span><span style='font-weight: bold;font-size: 12px;'>Dr. Leela Menon", "Signed By</span> <span style='font-weight: bold;font-size: 12px;'>Dr. Anita Rao",
             "<img SRC='../AjaxRequest.aspx?ReqType=EMR-GetDocSignature&docode=D91'>", "Lab Results", "Haemoglobin", "Radiology Results", "Chest X-ray PA")

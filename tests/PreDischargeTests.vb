@@ -7,7 +7,7 @@ Public Class PreDischargeTests
         AssertContainsAll(strHtml, "PRE - DISCHARGE SUMMARY", "DEPARTMENT OF CARDIOLOGY", "In Patient", "T91.0 - Acute myocardial infarction of anterior wall",
             "<b>? " & vbLf & "T91.1 - Essential hypertension", "Dyslipidaemia", "History of present illness", "Breathlessness on exertion",
             "Bilateral basal crepitations", "Improved with diuretics", "Pacemaker implantation", "Sick sinus syndrome",
-            "<td class='TableData'>1</td>" & vbLf & "<td class='TableData'> Sulpha Drugs</td>", "Ecosprin 75 (Aspirin)", "Walk daily", "Lipid profile after a month",
+            "<td class='TableData'>1</td>" & vbLf & "<td class='TableData'> Sulpha Drugs</td>", "Ecosprin 75 (Aspirin)", ">After food &amp; water<", "Walk daily", "Lipid profile after a month",
             "Troponin I", "Echocardiogram", "$(document).ready(function() {   $('#divTools1').hide();});")
         Assert.DoesNotContain("Atorva", strHtml)
     End Sub

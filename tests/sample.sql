@@ -42,7 +42,7 @@ INSERT INTO icd_master VALUES ('T91.0', 'Acute myocardial infarction of anterior
     ('T91.2', 'Type 2 diabetes mellitus'), ('T91.3', 'Fracture of neck of femur');
 
 INSERT INTO patient VALUES
-    ('P901', 'RAVI KUMAR', 'M', '1960-05-10', '14 Temple Street', 'Ernakulam', 'Kerala', 'Central'),
+    ('P901', 'RAVI KUMAR', 'M', '1960-05-10', '14 & 15 Temple Street', 'Ernakulam', 'Kerala', 'Central'),
     ('P902', 'MARY THOMAS', 'F', '1941-02-01', NULL, NULL, NULL, 'North'),
     ('P903', 'JOHN PAUL', 'M', '1985-07-15', NULL, NULL, NULL, NULL),
     ('P904', 'SITA DEVI', 'F', '1970-03-03', NULL, NULL, NULL, NULL),
@@ -79,11 +79,11 @@ INSERT INTO discharge_doctor (ds_slno, leftright, do_code, asstdo_code) VALUES (
 INSERT INTO discharge_diagnosis (ds_slno, icd_code, odn_report) VALUES (9001, 'T91.0', 0), (9001, 'T91.1', 1);
 INSERT INTO discharge_surgery VALUES (9001, '2026-11-22 14:00', 'CARDIOLOGY', 'Coronary angiography', 'LAD block', 'Via right radial', 'Single vessel disease');
 INSERT INTO discharge_medicine (ds_slno, itemcode, brand_name, dsc_medicine, multidosemark, vsn_qty, uomalias, dsc_alias, dsn_days, remarks) VALUES
-    (9001, 'M1', 'ECOSPRIN 75', 'ASPIRIN', 'N', 1, 'Tab', 'ONCE DAILY', 30, 'After food'),
+    (9001, 'M1', 'ECOSPRIN 75', 'ASPIRIN', 'N', 1, 'Tab', 'ONCE DAILY', 30, 'After food & at bedtime'),
     (9001, 'M2', 'METOLAR 25', 'METOPROLOL', 'Y', 1, 'Tab', NULL, 30, NULL);
 INSERT INTO discharge_medicine_dose (ds_slno, itemcode, itemmultifreq, itemmultiperiod, itemmultiperioddays, itemmultidose) VALUES
     (9001, 'M2', 'Morning', 'for ', '10 days', 2), (9001, 'M2', 'Night', 'for ', '20 days', 0.5);
-INSERT INTO discharge_other_advice VALUES (9001, 'Walking', '30 minutes a day');
+INSERT INTO discharge_other_advice VALUES (9001, 'Walking & yoga', '30 minutes a day');
 INSERT INTO lab_result VALUES ('P901', '2026-11-22 08:00', 'Haemoglobin', '13.2', 'g/dL', '13-17'),
     ('P901', '2026-10-01 08:00', 'Serum Sodium', '138', 'mmol/L', '135-145');
 INSERT INTO radiology_report VALUES ('P901', '2026-11-21 12:00', 'Chest X-ray PA', 'Cardiomegaly. Lung fields clear.');
@@ -94,7 +94,7 @@ VALUES (9002, 'P902', 'IP902', 'D91', 'H91', '2026-11-03 09:30', 'Cardiogenic sh
 INSERT INTO discharge_summary (ds_slno, pt_no, ip_no, do_code, dsc_mhcode, tr_slno, dsn_reviewdays, dsn_reviewtype, dsn_diabetic)
 VALUES (9003, 'P903', 'IP903', 'D91', 'H91', 5, 3, 0, 0);
 INSERT INTO discharge_summary (ds_slno, pt_no, ip_no, do_code, dsc_mhcode, dsn_reviewdays, dsn_reviewtype, dsn_diabetic, dsn_k, dsn_protien, dsn_cals, dsn_fluids)
-VALUES (9004, 'P904', 'IP904', 'D92', 'H91', 1, 2, 2, 1800, 40, 2, 1.5);
+VALUES (9004, 'P904', 'IP904', 'D92', 'H91', 1, 2, 2, 2, 40, 1800, 1.5);
 INSERT INTO discharge_diagnosis (ds_slno, icd_code, odn_report) VALUES (9004, 'T91.3', 0);
 INSERT INTO discharge_medicine (ds_slno, itemcode, brand_name, dsc_medicine, multidosemark, vsn_qty, uomalias, dsn_days) VALUES
     (9004, 'M3', 'SHELCAL', 'CALCIUM', 'Y', 2, 'Tab', 60);
@@ -121,7 +121,7 @@ INSERT INTO ip_diagnosis VALUES
     (9111, 'T91.2', 1, 0, '2026-12-02 10:00'), (9112, 'T91.3', 1, 0, '2026-12-03 10:00');
 INSERT INTO ip_prescription (opn_key, medicinename, genericname, dosage, total_qty, remarks) VALUES
     (9101, 'ATORVA 10', 'ATORVASTATIN', '1 Tab', '30', 'At night'),
-    (9102, 'ECOSPRIN 75', 'ASPIRIN', '1 Tab', '30', 'After food'),
+    (9102, 'ECOSPRIN 75', 'ASPIRIN', '1 Tab', '30', 'After food & water'),
     (9111, 'GLYCOMET 500', 'METFORMIN', '1 Tab', '60', 'After food');
 INSERT INTO ip_clinical_summary (ip_no, pt_no, do_code, opn_key, presentill, pastmedhist, examination, course) VALUES
     ('IP910', 'P910', 'D91', 9102, 'Breathlessness on exertion', NULL, 'Bilateral basal crepitations', 'Improved with diuretics');
