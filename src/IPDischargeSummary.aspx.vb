@@ -238,9 +238,9 @@ Partial Class EMR_IPDischargeSummary
                 'Patient Header (Patient Name,Gender,Age,Admit date,Discharge date)
 
                 If Not IsDBNull(dtDisSummary.Rows(0)("DEATHDATE")) Then
-                    sHtml.AppendLine(GenarateIpPatientInfo(dtDisSummary.Rows(0)("DEATHDATE")))
+                    sHtml.AppendLine(GenerateIpPatientInfo(dtDisSummary.Rows(0)("DEATHDATE")))
                 Else
-                    sHtml.AppendLine(GenarateIpPatientInfo())
+                    sHtml.AppendLine(GenerateIpPatientInfo())
                 End If
 
                 'Vitals
@@ -953,7 +953,7 @@ Partial Class EMR_IPDischargeSummary
             End If
             sHtml.AppendLine("</table>")
 
-            sHtml.AppendLine(GenarateIpPatientInfo())
+            sHtml.AppendLine(GenerateIpPatientInfo())
 
             If oIPConsultDto.OpnKey > 0 Then
                 dtDiagnosis = opr.LoadDiagnosis(Request("pt_no"), oIPConsultDto.OpnKey, Nothing, Request("DoCode"), "", "")
@@ -1233,7 +1233,7 @@ Partial Class EMR_IPDischargeSummary
         End Try
     End Sub
 
-    Public Function GenarateIpPatientInfo(Optional ByRef DtathDate As Date = #12:00:00 AM#) As String
+    Public Function GenerateIpPatientInfo(Optional ByRef DeathDate As Date = Nothing) As String
         Dim dtPatientAdmissions, dtPtTableList, dtDischargeDate As New DataTable
 
         Dim IpBll As New InPatientBLL
@@ -1293,7 +1293,7 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.Append("<td><strong></strong></td>")
                 End If
 
-                If DtathDate <> Nothing Then
+                If DeathDate <> Nothing Then
                     sHtml.Append("</tr>")
                     sHtml.Append("<tr>")
                     sHtml.Append("<td bgcolor='#F5F5F5' class='style1'></td>")
@@ -1308,15 +1308,15 @@ Partial Class EMR_IPDischargeSummary
                         sHtml.Append("<td><strong></strong></td>")
                     End If
                     sHtml.Append("<td bgcolor='#F5F5F5'>Death Date</td>")
-                    sHtml.Append("<td class='PatientDetails'><strong>" + objGenFunctions.GetDateString(DtathDate, "dd/MM/yyyy hh:mm:ss tt") + "</strong></td>")
+                    sHtml.Append("<td class='PatientDetails'><strong>" + objGenFunctions.GetDateString(DeathDate, "dd/MM/yyyy hh:mm:ss tt") + "</strong></td>")
                 End If
                 sHtml.Append("</tr>")
                 sHtml.Append(" <tr>")
-                If DtathDate <> Nothing Then
+                If DeathDate <> Nothing Then
                     sHtml.Append("<td bgcolor='#F5F5F5' class='style1'></td>")
                 End If
                 sHtml.Append("<td bgcolor='#F5F5F5' class='style1'></td>")
-                If DtathDate = Nothing Then
+                If DeathDate = Nothing Then
                     If Not IsDBNull(dtPtTableList.Rows(0)("address2")) Then
                         sHtml.Append("<td class='PatientDetails'><strong>" & HttpUtility.HtmlEncode(dtPtTableList.Rows(0)("address2").ToString()))
                         If Not IsDBNull(dtPtTableList.Rows(0)("address3")) Then
@@ -1358,7 +1358,7 @@ Partial Class EMR_IPDischargeSummary
                 sHtml.Append(" </tbody></table>")
 
             End If
-            GenarateIpPatientInfo = sHtml.ToString()
+            GenerateIpPatientInfo = sHtml.ToString()
         Catch ex As Exception
             objGenFunctions.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
             Return Nothing
@@ -1384,7 +1384,7 @@ Partial Class EMR_IPDischargeSummary
             ElseIf Request("CallFrom") = "PrvDisSum" Or Request("CallFrom") = "PrvDisSumD" Then
                 RunScript("$('#DivPageToolBar').show();", True)
                 RunScript("$('#TblLogo,#TblHosp').show();", True)
-                LoadDisachargedate()
+                LoadDischargeDates()
                 LoadDischargeSummary()
             Else
                 LoadDischargeSummary()
@@ -1401,7 +1401,7 @@ Partial Class EMR_IPDischargeSummary
         End If
         ClientScript.RegisterClientScriptBlock(Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") & Rnd(1500), Script, True)
     End Sub
-    Private Sub LoadDisachargedate()
+    Private Sub LoadDischargeDates()
         Dim DataDac As New DischargeSummaryBLL
         Dim dtDateNew As New DataTable
         Dim strNavLi As String = ""
