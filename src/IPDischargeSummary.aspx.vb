@@ -14,7 +14,7 @@ Partial Class EMR_IPDischargeSummary
 
     Public Sub LoadDischargeSummary()
         Dim PageIndex As Integer
-        Dim strDsSuppliescode As String
+        Dim strReviewType As String
         Dim IPDischargeBLL As New IPDischargeBLL
         Dim dtHosp As New DataTable
         Dim oHospitalBLL As New HospitalBLL
@@ -28,10 +28,10 @@ Partial Class EMR_IPDischargeSummary
         Dim dtAllegies As New DataTable
         Dim dtsurginfo As New DataTable
         Dim dtDiagnosis As New DataTable
-        Dim IsAllergy As Boolean = False
+        Dim HasPrescription As Boolean = False
         Dim IsDeath As Boolean = False
         Dim DocName As String = ""
-        Dim Countno As Integer
+        Dim DietType As Integer
         Dim ReviewDays As String = ""
         Dim oDoctorBLL As New DoctorBLL
         Dim dtDoctorList As New DataTable
@@ -40,8 +40,8 @@ Partial Class EMR_IPDischargeSummary
         Dim strBu As String = ""
         Dim slno As Integer
         Dim bindMulti As Boolean
-        Dim Routing As String
-        Dim dischargetype As String
+        Dim Dosage As String
+        Dim Frequency As String
         Dim oLabResultBLL As LabResultBLL
 
         sHtml.Append("")
@@ -245,15 +245,15 @@ Partial Class EMR_IPDischargeSummary
 
                 'Vitals
                 If Not IsDBNull(dtDisSummary.Rows(0)("sbp")) Or Not IsDBNull(dtDisSummary.Rows(0)("dbp")) Or Not IsDBNull(dtDisSummary.Rows(0)("weight")) Or Not IsDBNull(dtDisSummary.Rows(0)("HC")) Then
-                    Dim bp As Double = IIf(IsDBNull(dtDisSummary.Rows(0)("sbp")) = False, dtDisSummary.Rows(0)("sbp"), 0)
-                    Dim bp1 As Double = IIf(IsDBNull(dtDisSummary.Rows(0)("dbp")) = False, dtDisSummary.Rows(0)("dbp"), 0)
+                    Dim SystolicBP As Double = IIf(IsDBNull(dtDisSummary.Rows(0)("sbp")) = False, dtDisSummary.Rows(0)("sbp"), 0)
+                    Dim DiastolicBP As Double = IIf(IsDBNull(dtDisSummary.Rows(0)("dbp")) = False, dtDisSummary.Rows(0)("dbp"), 0)
                     Dim Weight As Double = IIf(IsDBNull(dtDisSummary.Rows(0)("weight")) = False, dtDisSummary.Rows(0)("weight"), 0)
                     Dim HC As Double = IIf(IsDBNull(dtDisSummary.Rows(0)("HC")) = False, dtDisSummary.Rows(0)("HC"), 0)
 
-                    If bp <> 0 Or bp1 <> 0 Or Weight <> 0 Or HC <> 0 Then
+                    If SystolicBP <> 0 Or DiastolicBP <> 0 Or Weight <> 0 Or HC <> 0 Then
                         sHtml.AppendLine("<table style='border: 1px solid rgb(218, 218, 218);' border='0'  id='TblVital'  width='100%' cellpadding='2' cellspacing='5'>")
                         sHtml.AppendLine("<tr style='height:20px'>")
-                        If bp <> 0 Or bp1 <> 0 Then
+                        If SystolicBP <> 0 Or DiastolicBP <> 0 Then
                             sHtml.AppendLine("<td>BP</td>")
                             sHtml.AppendLine("<td style='width:2%;'>:</td>")
                             sHtml.AppendLine("<td>" + dtDisSummary.Rows(0)("sbp").ToString() + " / " + dtDisSummary.Rows(0)("dbp").ToString() + " mm Hg</td>")
@@ -640,22 +640,22 @@ Partial Class EMR_IPDischargeSummary
                         If row("MultiDoseMark") = "Y" Then
                             Dim detaildrs() As DataRow
                             detaildrs = dtMedDaysdetl.Select("ItemCode='" & row("ItemCode") & "'", "")
-                            Routing = ""
-                            dischargetype = ""
+                            Dosage = ""
+                            Frequency = ""
                             bindMulti = True
                             For Each row1 As DataRow In detaildrs
-                                dischargetype = dischargetype & row1("itemmultifreq") & "  " & row1("itemmultiperiod") & "" & row1("itemmultiperioddays") & "</br>"
+                                Frequency = Frequency & row1("itemmultifreq") & "  " & row1("itemmultiperiod") & "" & row1("itemmultiperioddays") & "</br>"
                                 If Val(row1("itemmultidose")) <= 0 Then
                                     bindMulti = False
                                 End If
-                                Routing = Routing & row1("itemmultidose") & row("UomAlias") & "</br>"
+                                Dosage = Dosage & row1("itemmultidose") & row("UomAlias") & "</br>"
                             Next
                             If bindMulti Then
-                                sHtml.AppendLine("<td class='TableData'> " + Routing + "</td>")
+                                sHtml.AppendLine("<td class='TableData'> " + Dosage + "</td>")
                             Else
                                 sHtml.AppendLine("<td class='TableData'> " & Val(row("vsn_qty")) & row("UomAlias") & "</td>")
                             End If
-                            sHtml.AppendLine("<td class='TableData'> " + dischargetype + "</td>")
+                            sHtml.AppendLine("<td class='TableData'> " + Frequency + "</td>")
                         Else
                             sHtml.AppendLine("<td class='TableData'> " & Val(row("vsn_qty")) & row("UomAlias") & "</td>")
                             sHtml.AppendLine("<td class='TableData'> " + StrConv(IIf(IsDBNull(row("DSC_ALIAS")), "", row("DSC_ALIAS")), VbStrConv.ProperCase) + "</td>")
@@ -664,7 +664,7 @@ Partial Class EMR_IPDischargeSummary
                         sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("DSN_DAYS")), "", row("DSN_DAYS")) & "</td>")
                         sHtml.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(row("Remarks")), "", row("Remarks")).ToString()) & "</td>")
                         sHtml.AppendLine("</tr>")
-                        IsAllergy = True
+                        HasPrescription = True
                     Next
                     sHtml.AppendLine("</Table>")
                 End If
@@ -692,7 +692,7 @@ Partial Class EMR_IPDischargeSummary
 
                 If dtDisSummary.Rows(0)("Dsc_advice").ToString().Trim <> "" Then
                     sHtml.AppendLine("<table border='0' id='TblOtherAdvice'  width='100%' cellpadding='2' cellspacing='5'>")
-                    If IsAllergy = False Then
+                    If HasPrescription = False Then
                         sHtml.AppendLine("<tr style='height:20px'>")
                         sHtml.AppendLine("<th Class='DisHead' colspan='5'>Advice On Discharge</th>")
                         sHtml.AppendLine("</tr>")
@@ -723,15 +723,15 @@ Partial Class EMR_IPDischargeSummary
                 If dtDisSummary.Rows(0)("DSN_REVIEWDAYS").ToString() <> "0" Then
                     If Not IsDBNull(dtDisSummary.Rows(0)("DSN_REVIEWTYPE")) Then
                         If dtDisSummary.Rows(0)("DSN_REVIEWTYPE").ToString() = 0 Then
-                            strDsSuppliescode = "Days"
+                            strReviewType = "Days"
                         ElseIf dtDisSummary.Rows(0)("DSN_REVIEWTYPE").ToString() = 1 Then
-                            strDsSuppliescode = "Weeks"
+                            strReviewType = "Weeks"
                         Else
-                            strDsSuppliescode = "Months"
+                            strReviewType = "Months"
                         End If
                     End If
-                    If strDsSuppliescode <> "" Then
-                        ReviewDays = "Review after " + dtDisSummary.Rows(0)("DSN_REVIEWDAYS").ToString + " " + strDsSuppliescode
+                    If strReviewType <> "" Then
+                        ReviewDays = "Review after " + dtDisSummary.Rows(0)("DSN_REVIEWDAYS").ToString + " " + strReviewType
                     End If
                     sHtml.AppendLine("<table border='0' id='TblReview'  width='100%' cellpadding='2' cellspacing='5'>")
                     sHtml.AppendLine("<tr style='height:30px'>")
@@ -741,12 +741,12 @@ Partial Class EMR_IPDischargeSummary
                 End If
 
                 Dim strDiet As String = ""
-                Countno = Val(dtDisSummary.Rows(0)("DSN_DIABETIC").ToString())
-                If Countno = 0 Then
+                DietType = Val(dtDisSummary.Rows(0)("DSN_DIABETIC").ToString())
+                If DietType = 0 Then
                     strDiet += "Normal Diet,"
-                ElseIf Countno = 1 Then
+                ElseIf DietType = 1 Then
                     strDiet += "Diabetic Diet,"
-                ElseIf Countno = 2 Then
+                ElseIf DietType = 2 Then
                     strDiet += "CRF Diet,"
                 End If
                 If Not IsDBNull(dtDisSummary.Rows(0)("DSN_cals")) AndAlso dtDisSummary.Rows(0)("DSN_cals").ToString() <> 0 Then
@@ -841,12 +841,12 @@ Partial Class EMR_IPDischargeSummary
         Dim dttemplate As New DataTable
         Dim sHtml As New System.Text.StringBuilder("")
         Dim PageIndex As Integer
-        Dim IsAllergy As Boolean
+        Dim HasPrescription As Boolean
         Dim dtPresdrugsTable As New DataTable
         Dim dtAllegies As New DataTable
         Dim dtSurgerydat As New DataTable
         Dim dtDiagnosis As New DataTable
-        IsAllergy = False
+        HasPrescription = False
         Dim oDoctorBLL1 As New DoctorBLL
         Dim dtDoctorList As New DataTable
         Dim dtCriteria As New Criteria
@@ -1011,7 +1011,7 @@ Partial Class EMR_IPDischargeSummary
             If Not IsDBNull(oIPConsultDto.IPOthrDiagnosis) AndAlso oIPConsultDto.IPOthrDiagnosis <> "" Then
 
                 sHtml.AppendLine("<table border='0' id='TblOtherInvestigation'  width='100%' cellpadding='2' cellspacing='5'>")
-                If IsAllergy = False Then
+                If HasPrescription = False Then
                     sHtml.AppendLine("<tr style='height:20px'>")
                     sHtml.AppendLine("<th Class='DisHead' colspan='5'>Other Diagnosis</th>")
                     sHtml.AppendLine("</tr>")
@@ -1177,7 +1177,7 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("Total_Qty")), "", row("Total_Qty")) & "</td>")
                     sHtml.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(row("Remarks")), "", row("Remarks")).ToString()) & "</td>")
                     sHtml.AppendLine("</tr>")
-                    IsAllergy = True
+                    HasPrescription = True
                 Next
                 sHtml.AppendLine("</Table>")
 
@@ -1185,7 +1185,7 @@ Partial Class EMR_IPDischargeSummary
                 If Not IsDBNull(oIPConsultDto.IPOthrAdvice) AndAlso oIPConsultDto.IPOthrAdvice <> "" Then
 
                     sHtml.AppendLine("<table border='0' id='TblOtherAdvice'  width='100%' cellpadding='2' cellspacing='5'>")
-                    If IsAllergy = False Then
+                    If HasPrescription = False Then
                         sHtml.AppendLine("<tr style='height:20px'>")
                         sHtml.AppendLine("<th Class='DisHead' colspan='5'>Other Advices</th>")
                         sHtml.AppendLine("</tr>")
@@ -1200,7 +1200,7 @@ Partial Class EMR_IPDischargeSummary
                 If Not IsDBNull(oIPConsultDto.IPOthrInvestigation) AndAlso oIPConsultDto.IPOthrInvestigation <> "" Then
 
                     sHtml.AppendLine("<table border='0' id='TblOtherInvestigation'  width='100%' cellpadding='2' cellspacing='5'>")
-                    If IsAllergy = False Then
+                    If HasPrescription = False Then
                         sHtml.AppendLine("<tr style='height:20px'>")
                         sHtml.AppendLine("<th Class='DisHead' colspan='5'>Other Investigation</th>")
                         sHtml.AppendLine("</tr>")
