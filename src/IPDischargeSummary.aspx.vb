@@ -835,7 +835,7 @@ Partial Class EMR_IPDischargeSummary
     End Sub
 
     Public Sub LoadPreDischargeSummary()
-        Dim IpNoBLL As New IPDischargeBLL
+        Dim oIPDischargeBLL As New IPDischargeBLL
         Dim dtHosp As New DataTable
         Dim oHospitalBll As New HospitalBLL
         Dim dttemplate As New DataTable
@@ -847,9 +847,9 @@ Partial Class EMR_IPDischargeSummary
         Dim dtSurgerydat As New DataTable
         Dim dtDiagnosis As New DataTable
         HasPrescription = False
-        Dim oDoctorBLL1 As New DoctorBLL
+        Dim oDoctorBLL As New DoctorBLL
         Dim dtDoctorList As New DataTable
-        Dim dtCriteria As New Criteria
+        Dim oCriteria As New Criteria
         Dim strDept As String = ""
         Dim strBu As String = ""
         Dim SpecName As String = ""
@@ -857,8 +857,8 @@ Partial Class EMR_IPDischargeSummary
         Dim dtPreData As New DataTable
         Dim oIPConsultDto As New IPConsultDto
         Dim oIPConsultBLL As New IPConsultBLL
-        Dim IpPresCriBll As New IPPrescriptionBLL()
-        Dim opr As New IpDiagnosisBLL
+        Dim oIPPrescriptionBLL As New IPPrescriptionBLL()
+        Dim oIpDiagnosisBLL As New IpDiagnosisBLL
         Dim ConsultDate As Date
         sHtml.Append("")
 
@@ -917,8 +917,8 @@ Partial Class EMR_IPDischargeSummary
 
             dtPreData = oClinicalSummaryBll.GetClinicalSummary(Request("IPNo"), Request("DoCode"), Request("pt_no"), SpecName, Request("OpnKey"))
 
-            dtCriteria.Add("DoCode", "=", Request("DoCode").ToString(), "")
-            dtDoctorList = oDoctorBLL1.RetrieveAsDt(dtCriteria, "")
+            oCriteria.Add("DoCode", "=", Request("DoCode").ToString(), "")
+            dtDoctorList = oDoctorBLL.RetrieveAsDt(oCriteria, "")
 
             sHtml.AppendLine("<div id='DivDischargeSub' Style='height: 96%;width=100%;padding:4px'>")
             sHtml.AppendLine("<table class='TableData FS11'  id='TblLogo'  width='10%'  style='float: left'>")
@@ -956,13 +956,13 @@ Partial Class EMR_IPDischargeSummary
             sHtml.AppendLine(GenerateIpPatientInfo())
 
             If oIPConsultDto.OpnKey > 0 Then
-                dtDiagnosis = opr.LoadDiagnosis(Request("pt_no"), oIPConsultDto.OpnKey, Nothing, Request("DoCode"), "", "")
+                dtDiagnosis = oIpDiagnosisBLL.LoadDiagnosis(Request("pt_no"), oIPConsultDto.OpnKey, Nothing, Request("DoCode"), "", "")
             End If
             Dim CopiedtDiagnosis As DataTable
             CopiedtDiagnosis = dtDiagnosis.Clone()
             If dtDiagnosis Is Nothing Or dtDiagnosis.Rows.Count = 0 Or oIPConsultDto.OpnKey = 0 Then
 
-                dtDiagnosis = opr.LoadDiagnosis(Request("pt_no"), 0, Nothing, Request("DoCode"), "", "")
+                dtDiagnosis = oIpDiagnosisBLL.LoadDiagnosis(Request("pt_no"), 0, Nothing, Request("DoCode"), "", "")
 
                 If dtDiagnosis.Rows.Count > 0 Then
                     CopiedtDiagnosis = dtDiagnosis.Select("OPN_KEY= max(OPN_KEY)", "OPN_KEY desc,ICD_LEVEL asc,VSD_DATE desc").CopyToDataTable()
@@ -1117,7 +1117,7 @@ Partial Class EMR_IPDischargeSummary
             'ALLERGIES
             PageIndex = 0
             If Request("pt_no") <> "" Then
-                dtAllegies = IpNoBLL.LoadDischargeAllergies(Request("pt_no"))
+                dtAllegies = oIPDischargeBLL.LoadDischargeAllergies(Request("pt_no"))
             End If
             If dtAllegies.Rows.Count > 0 Then
                 If dtAllegies.Rows.Count > 0 Then
@@ -1142,12 +1142,12 @@ Partial Class EMR_IPDischargeSummary
 
             'PRESCRIPTION MEDICINES
             If oIPConsultDto.OpnKey > 0 Then
-                dtPresdrugsTable = IpPresCriBll.LoadPrescription(oIPConsultDto.OpnKey, "", Request("CvSlno"), Request("TrSlno"), "", "N", "N", "N", "", "", "N")
+                dtPresdrugsTable = oIPPrescriptionBLL.LoadPrescription(oIPConsultDto.OpnKey, "", Request("CvSlno"), Request("TrSlno"), "", "N", "N", "N", "", "", "N")
                 If dtPresdrugsTable IsNot Nothing AndAlso dtPresdrugsTable.Rows.Count = 0 Then
-                    dtPresdrugsTable = IpPresCriBll.LoadPreviousPrescription(Request("pt_no"), Request("Docode"), 0, Request("IpNo"), False)
+                    dtPresdrugsTable = oIPPrescriptionBLL.LoadPreviousPrescription(Request("pt_no"), Request("Docode"), 0, Request("IpNo"), False)
                 End If
             Else
-                dtPresdrugsTable = IpPresCriBll.LoadPreviousPrescription(Request("pt_no"), Request("Docode"), 0, Request("IpNo"), False)
+                dtPresdrugsTable = oIPPrescriptionBLL.LoadPreviousPrescription(Request("pt_no"), Request("Docode"), 0, Request("IpNo"), False)
             End If
 
             PageIndex = 0
