@@ -25,7 +25,7 @@ Partial Class EMR_IPDischargeSummary
         Dim dtOtherAdvice As New DataTable
         Dim dtMedDaysdetl As New DataTable
         Dim oIPDischargeBLL As New IPDischargeBLL
-        Dim dtAllegies As New DataTable
+        Dim dtAllergies As New DataTable
         Dim dtsurginfo As New DataTable
         Dim dtDiagnosis As New DataTable
         Dim HasPrescription As Boolean = False
@@ -360,11 +360,11 @@ Partial Class EMR_IPDischargeSummary
                 End If
                 'ALLERGIES
                 If dtDisSummary.Rows(0)("pt_no").ToString().Trim <> "" Then
-                    dtAllegies = IPDischargeBLL.LoadDischargeAllergies(dtDisSummary.Rows(0)("pt_no").ToString())
+                    dtAllergies = IPDischargeBLL.LoadDischargeAllergies(dtDisSummary.Rows(0)("pt_no").ToString())
                 End If
 
-                If dtAllegies.Rows.Count > 0 Then
-                    If dtAllegies.Rows.Count > 0 Then
+                If dtAllergies.Rows.Count > 0 Then
+                    If dtAllergies.Rows.Count > 0 Then
                         sHtml.AppendLine("<table class='TableData FS11 TableDataHover' style='width:100%;'>")
                         sHtml.AppendLine("<tr style='height:20px'>")
                         sHtml.AppendLine("<th colspan='2' Class='DisHead'>Allergies</th>")
@@ -374,7 +374,7 @@ Partial Class EMR_IPDischargeSummary
                         sHtml.AppendLine("<td class='TableHead'>Medicine</td>")
                         sHtml.AppendLine("</tr>")
                     End If
-                    For Each row As DataRow In dtAllegies.Rows
+                    For Each row As DataRow In dtAllergies.Rows
                         PageIndex += 1
                         sHtml.AppendLine("<tr>")
                         sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
@@ -843,7 +843,7 @@ Partial Class EMR_IPDischargeSummary
         Dim PageIndex As Integer
         Dim HasPrescription As Boolean
         Dim dtPresdrugsTable As New DataTable
-        Dim dtAllegies As New DataTable
+        Dim dtAllergies As New DataTable
         Dim dtSurgerydat As New DataTable
         Dim dtDiagnosis As New DataTable
         HasPrescription = False
@@ -1117,10 +1117,10 @@ Partial Class EMR_IPDischargeSummary
             'ALLERGIES
             PageIndex = 0
             If Request("pt_no") <> "" Then
-                dtAllegies = oIPDischargeBLL.LoadDischargeAllergies(Request("pt_no"))
+                dtAllergies = oIPDischargeBLL.LoadDischargeAllergies(Request("pt_no"))
             End If
-            If dtAllegies.Rows.Count > 0 Then
-                If dtAllegies.Rows.Count > 0 Then
+            If dtAllergies.Rows.Count > 0 Then
+                If dtAllergies.Rows.Count > 0 Then
                     sHtml.AppendLine("<table class='TableData FS11 TableDataHover' style='width:100%;'>")
                     sHtml.AppendLine("<tr style='height:20px'>")
                     sHtml.AppendLine("<th colspan='2' Class='DisHead'>Allergies</th>")
@@ -1130,7 +1130,7 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.AppendLine("<td class='TableHead'>Medicine</td>")
                     sHtml.AppendLine("</tr>")
                 End If
-                For Each row As DataRow In dtAllegies.Rows
+                For Each row As DataRow In dtAllergies.Rows
                     PageIndex += 1
                     sHtml.AppendLine("<tr>")
                     sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
