@@ -13,7 +13,7 @@ Partial Class EMR_IPDischargeSummary
 
 
     Public Sub LoadDischargeSummary()
-        Dim PageIndex As Integer
+        Dim RowNo As Integer
         Dim strReviewType As String
         Dim IPDischargeBLL As New IPDischargeBLL
         Dim dtHosp As New DataTable
@@ -375,9 +375,9 @@ Partial Class EMR_IPDischargeSummary
                         sHtml.AppendLine("</tr>")
                     End If
                     For Each row As DataRow In dtAllergies.Rows
-                        PageIndex += 1
+                        RowNo += 1
                         sHtml.AppendLine("<tr>")
-                        sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                        sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                         sHtml.AppendLine("<td class='TableData'> " + StrConv(IIf(IsDBNull(row("Meddesc")), "", row("Meddesc")), VbStrConv.ProperCase) + "</td>")
                         sHtml.AppendLine("</tr>")
                     Next
@@ -388,7 +388,7 @@ Partial Class EMR_IPDischargeSummary
                 If Val(dtDisSummary.Rows(0)("ds_slno").ToString()) > 0 Then
                     dtsurginfo = IPDischargeBLL.LoadDischargeSurgery(Val(dtDisSummary.Rows(0)("ds_slno").ToString()))
                 End If
-                PageIndex = 0
+                RowNo = 0
                 If dtsurginfo.Rows.Count > 0 Then
                     If dtsurginfo.Rows.Count > 0 Then
                         sHtml.AppendLine("<table class='TableData FS11' style='width:100%;'>")
@@ -404,9 +404,9 @@ Partial Class EMR_IPDischargeSummary
                         sHtml.AppendLine("</tr>")
                     End If
                     For Each row As DataRow In dtsurginfo.Rows
-                        PageIndex += 1
+                        RowNo += 1
                         sHtml.AppendLine("<tr>")
-                        sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                        sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                         If Not IsDBNull(row("SURGDATE")) Then
                             sHtml.AppendLine("<td class='TableData'> " + CDate(row("SURGDATE")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "</td>")
                         Else
@@ -501,7 +501,7 @@ Partial Class EMR_IPDischargeSummary
                 If Val(dtDisSummary.Rows(0)("ds_slno").ToString()) > 0 Then
                     dtsurginfo = IPDischargeBLL.LoadDischargeSurgicalDetails(Val(dtDisSummary.Rows(0)("ds_slno").ToString()))
                 End If
-                PageIndex = 0
+                RowNo = 0
                 If dtsurginfo.Rows.Count > 0 Then
                     If dtsurginfo.Rows.Count > 0 Then
                         sHtml.AppendLine("<table class='TableData FS11 TableDataHover' style='width:100%;'>")
@@ -519,9 +519,9 @@ Partial Class EMR_IPDischargeSummary
                         sHtml.AppendLine("</tr>")
                     End If
                     For Each row As DataRow In dtsurginfo.Rows
-                        PageIndex += 1
+                        RowNo += 1
                         sHtml.AppendLine("<tr>")
-                        sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                        sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                         If Not IsDBNull(row("SURGDATE")) Then
                             sHtml.AppendLine("<td class='TableData'> " + CDate(row("SURGDATE")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "</td>")
                         Else
@@ -612,7 +612,7 @@ Partial Class EMR_IPDischargeSummary
                     dtOtherAdvice = IPDischargeBLL.LoadDischargeOtherAdvice(Val(Val(dtDisSummary.Rows(0)("ds_slno").ToString())))
                     dtMedDaysdetl = oIPDischargeBLL.GetDischargeMedicineMultiDosageDt(Request("ipno"), CStr(Val(dtDisSummary.Rows(0)("ds_slno").ToString())), "")
                 End If
-                PageIndex = 0
+                RowNo = 0
 
 
                 If dtpresmedi.Rows.Count > 0 Then
@@ -633,9 +633,9 @@ Partial Class EMR_IPDischargeSummary
                         sHtml.AppendLine("</tr>")
                     End If
                     For Each row As DataRow In dtpresmedi.Rows
-                        PageIndex += 1
+                        RowNo += 1
                         sHtml.AppendLine("<tr>")
-                        sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                        sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                         sHtml.AppendLine("<td class='TableData'>" + StrConv(row("Brand_Name"), VbStrConv.ProperCase) + " (" + StrConv(row("DSC_MEDICINE"), VbStrConv.ProperCase) + ")</td>")
                         If row("MultiDoseMark") = "Y" Then
                             Dim detaildrs() As DataRow
@@ -669,7 +669,7 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.AppendLine("</Table>")
                 End If
 
-                PageIndex = 0
+                RowNo = 0
                 If dtOtherAdvice.Rows.Count > 0 Then
                     sHtml.AppendLine("<table class='TableData FS11' style='width:100%;'>")
                     sHtml.AppendLine("<tr style='height:20px'>")
@@ -680,9 +680,9 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.AppendLine("<tr>")
                     sHtml.AppendLine("</tr>")
                     For Each row As DataRow In dtOtherAdvice.Rows
-                        PageIndex += 1
+                        RowNo += 1
                         sHtml.AppendLine("<tr>")
-                        sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                        sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                         sHtml.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(row("OTHER_MED")), "", row("OTHER_MED")).ToString()) & "</td>")
                         sHtml.AppendLine("<td class='TableData'>" & HttpUtility.HtmlEncode(IIf(IsDBNull(row("OTHER_REM")), "", row("OTHER_REM")).ToString()) & "</td>")
                         sHtml.AppendLine("</tr>")
@@ -840,7 +840,7 @@ Partial Class EMR_IPDischargeSummary
         Dim oHospitalBll As New HospitalBLL
         Dim dttemplate As New DataTable
         Dim sHtml As New System.Text.StringBuilder("")
-        Dim PageIndex As Integer
+        Dim RowNo As Integer
         Dim HasPrescription As Boolean
         Dim dtPresdrugsTable As New DataTable
         Dim dtAllergies As New DataTable
@@ -1046,7 +1046,7 @@ Partial Class EMR_IPDischargeSummary
 
             'SURGICAL DETAILS
             dtSurgerydat = oClinicalSummaryBll.GetSurgeryDetails(Request("IPNo"), Request("pt_no"), Request("DoCode"), "", Date.MinValue)
-            PageIndex = 0
+            RowNo = 0
             If dtSurgerydat.Rows.Count > 0 Then
                 If dtSurgerydat.Rows.Count > 0 Then
                     sHtml.AppendLine("<table class='TableData FS11' style='width:100%;'>")
@@ -1062,9 +1062,9 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.AppendLine("</tr>")
                 End If
                 For Each row As DataRow In dtSurgerydat.Rows
-                    PageIndex += 1
+                    RowNo += 1
                     sHtml.AppendLine("<tr>")
-                    sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                    sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                     If Not IsDBNull(row("OT_DATE")) Then
                         sHtml.AppendLine("<td class='TableData'> " + CDate(row("OT_DATE")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "</td>")
                     Else
@@ -1094,11 +1094,11 @@ Partial Class EMR_IPDischargeSummary
 
                 End If
 
-                PageIndex = 0
+                RowNo = 0
                 For Each row As DataRow In dtSurgerydat.Rows
-                    PageIndex += 1
+                    RowNo += 1
                     sHtml.AppendLine("<tr>")
-                    sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                    sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                     If Not IsDBNull(row("OT_DATE")) Then
                         sHtml.AppendLine("<td class='TableData'> " + CDate(row("OT_DATE")).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "</td>")
                     Else
@@ -1115,7 +1115,7 @@ Partial Class EMR_IPDischargeSummary
             End If
 
             'ALLERGIES
-            PageIndex = 0
+            RowNo = 0
             If Request("pt_no") <> "" Then
                 dtAllergies = oIPDischargeBLL.LoadDischargeAllergies(Request("pt_no"))
             End If
@@ -1131,9 +1131,9 @@ Partial Class EMR_IPDischargeSummary
                     sHtml.AppendLine("</tr>")
                 End If
                 For Each row As DataRow In dtAllergies.Rows
-                    PageIndex += 1
+                    RowNo += 1
                     sHtml.AppendLine("<tr>")
-                    sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                    sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                     sHtml.AppendLine("<td class='TableData'> " + StrConv(IIf(IsDBNull(row("Meddesc")), "", row("Meddesc")), VbStrConv.ProperCase) + "</td>")
                     sHtml.AppendLine("</tr>")
                 Next
@@ -1150,7 +1150,7 @@ Partial Class EMR_IPDischargeSummary
                 dtPresdrugsTable = oIPPrescriptionBLL.LoadPreviousPrescription(Request("pt_no"), Request("Docode"), 0, Request("IpNo"), False)
             End If
 
-            PageIndex = 0
+            RowNo = 0
             If dtPresdrugsTable.Rows.Count > 0 Then
                 If dtPresdrugsTable.Rows.Count > 0 Then
                     sHtml.AppendLine("<table class='TableData FS11' style='width:100%;'>")
@@ -1169,9 +1169,9 @@ Partial Class EMR_IPDischargeSummary
                 End If
 
                 For Each row As DataRow In dtPresdrugsTable.Rows
-                    PageIndex += 1
+                    RowNo += 1
                     sHtml.AppendLine("<tr>")
-                    sHtml.AppendLine("<td class='TableData'>" & PageIndex & "</td>")
+                    sHtml.AppendLine("<td class='TableData'>" & RowNo & "</td>")
                     sHtml.AppendLine("<td class='TableData'>" + StrConv(row("MedicineName"), VbStrConv.ProperCase) + " (" + StrConv(row("GenericName"), VbStrConv.ProperCase) + ")</td>")
                     sHtml.AppendLine("<td class='TableData'> " & IIf(IsDBNull(row("Dosage")), "", row("Dosage")) & "</td>")
                     sHtml.AppendLine("<td class='TableData'>" & IIf(IsDBNull(row("Total_Qty")), "", row("Total_Qty")) & "</td>")
@@ -1405,27 +1405,27 @@ Partial Class EMR_IPDischargeSummary
         Dim DataDac As New DischargeSummaryBLL
         Dim dtDateNew As New DataTable
         Dim strNavLi As String = ""
-        Dim strPTNo As String = ""
+        Dim strDataAttributes As String = ""
         Dim CountNo As Integer = 0
         Dim objGenFunctions As New GenFunction
         Try
             dtDateNew = DataDac.GetDischargeDate(Request("Pt_No").ToString(), 0)
             strNavLi += "<ul style='padding-left: 0px; margin-top: 0px;'>"
             For Each row In dtDateNew.Rows
-                strPTNo = ""
-                strPTNo &= " data-ipno=" & IIf(IsDBNull(row("IP_NO")), "", row("IP_NO"))
-                strPTNo &= " data-docode=" & IIf(IsDBNull(row("do_code")), "", row("do_code"))
-                strPTNo += " data-admdate=" + objGenFunctions.GetDateString(CDate(row("IPD_Date")), "dd/MM/yyyy")
-                strPTNo += " data-disdate=" + objGenFunctions.GetDateString(CDate(row("IPD_DISC")), "dd/MM/yyyy")
-                strPTNo &= " data-trslno=" & IIf(IsDBNull(row("Tr_Slno")), "", row("Tr_Slno"))
-                strPTNo &= " data-cvslno=" & IIf(IsDBNull(row("Cv_slno")), "", row("Cv_slno"))
-                strPTNo &= " data-dsslno=" & IIf(IsDBNull(row("Ds_slno")), "", row("Ds_slno"))
+                strDataAttributes = ""
+                strDataAttributes &= " data-ipno=" & IIf(IsDBNull(row("IP_NO")), "", row("IP_NO"))
+                strDataAttributes &= " data-docode=" & IIf(IsDBNull(row("do_code")), "", row("do_code"))
+                strDataAttributes += " data-admdate=" + objGenFunctions.GetDateString(CDate(row("IPD_Date")), "dd/MM/yyyy")
+                strDataAttributes += " data-disdate=" + objGenFunctions.GetDateString(CDate(row("IPD_DISC")), "dd/MM/yyyy")
+                strDataAttributes &= " data-trslno=" & IIf(IsDBNull(row("Tr_Slno")), "", row("Tr_Slno"))
+                strDataAttributes &= " data-cvslno=" & IIf(IsDBNull(row("Cv_slno")), "", row("Cv_slno"))
+                strDataAttributes &= " data-dsslno=" & IIf(IsDBNull(row("Ds_slno")), "", row("Ds_slno"))
                 If CountNo = 0 Then
                     _Dsslno = row("Ds_slno")
                     _ipno = row("IP_NO")
-                    strNavLi += " <li class='MenuActive' " + strPTNo + ">"
+                    strNavLi += " <li class='MenuActive' " + strDataAttributes + ">"
                 Else
-                    strNavLi += " <li " + strPTNo + ">"
+                    strNavLi += " <li " + strDataAttributes + ">"
                 End If
                 strNavLi += "<span class='DClass'>" + objGenFunctions.GetDateString(CDate(row("IPD_DISC")), "dd/MM/yyyy") + "</span> "
                 strNavLi &= "<span class='DDClass'>Dr. " & IIf(IsDBNull(row("Doc_name")), "", row("Doc_name")) & "</span>"
