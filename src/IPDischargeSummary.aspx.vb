@@ -608,9 +608,9 @@ Partial Class EMR_IPDischargeSummary
 
                 'ORDER PRESCRIPTION
                 If Val(dtDisSummary.Rows(0)("ds_slno").ToString()) > 0 Then
-                    dtpresmedi = IPDischargeBLL.LoadDischargePrescription(Val(Val(dtDisSummary.Rows(0)("ds_slno").ToString())))
-                    dtOtherAdvice = IPDischargeBLL.LoadDischargeOtherAdvice(Val(Val(dtDisSummary.Rows(0)("ds_slno").ToString())))
-                    dtMedDaysdetl = oIPDischargeBLL.GetDischargeMedicineMultiDosageDt(Request("ipno"), CStr(Val(dtDisSummary.Rows(0)("ds_slno").ToString())), "")
+                    dtpresmedi = IPDischargeBLL.LoadDischargePrescription(Val(dtDisSummary.Rows(0)("ds_slno").ToString()))
+                    dtOtherAdvice = IPDischargeBLL.LoadDischargeOtherAdvice(Val(dtDisSummary.Rows(0)("ds_slno").ToString()))
+                    dtMedDaysdetl = oIPDischargeBLL.GetDischargeMedicineMultiDosageDt(Request("ipno"), Val(dtDisSummary.Rows(0)("ds_slno").ToString()), "")
                 End If
                 RowNo = 0
 
