@@ -46,13 +46,13 @@ Partial Class EMR_IPDischargeSummary
 
         sHtml.Append("")
         sAppHtml.Append("")
-        Dim oDoctorSettingsBLL As Datamate.Mediware.CAS.Domain.SettingsBLL
-        oDoctorSettingsBLL = New Datamate.Mediware.CAS.Domain.SettingsBLL
+        Dim oSettingsBLL As Datamate.Mediware.CAS.Domain.SettingsBLL
+        oSettingsBLL = New Datamate.Mediware.CAS.Domain.SettingsBLL
         Dim odocSettings As New DoctorSettingsDto
         Dim oIpBLL As New IPDischargeBLL
         Dim oClinicalParamSettings As New DataTable
         Dim oHospitalSettings As New HospitalSettingsDto
-        odocSettings = oDoctorSettingsBLL.GetDoctorSettings(Request("DoCode"))
+        odocSettings = oSettingsBLL.GetDoctorSettings(Request("DoCode"))
 
         Try
             If Request("CallFrom") = "PrvDisSum" Then
@@ -107,7 +107,7 @@ Partial Class EMR_IPDischargeSummary
                 End If
             End If
 
-            oHospitalSettings = oDoctorSettingsBLL.GetHospitalSettings()
+            oHospitalSettings = oSettingsBLL.GetHospitalSettings()
             If dtDisSummary.Rows.Count > 0 Then
                 If oHospitalSettings.dDsAccessFrom <> Nothing Then
                     Dim dtMenu As New DataTable
